@@ -1,8 +1,8 @@
 Namespace BD
 
     ''' <summary>
-    ''' Opens and closes the SQL Server connection. The connection string is read from the
-    ''' environment variable TIPOTRANSPORTE_CONEXION.
+    ''' Opens and closes the SQL Server connection whose string is in the environment variable
+    ''' TIPOTRANSPORTE_CONEXION.
     ''' </summary>
     Public Class ABD
 

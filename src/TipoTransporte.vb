@@ -26,14 +26,14 @@ Public Class TipoTransporte
         cnn = New SqlClient.SqlConnection
         cnn = ser.Abrir
 
-        Dim pri As Long = max.MaximoMas1("CODTRANSPORTE", "TIPOTRANSPORTE", cnn)
-
-        ' A result of 0 becomes 1, so the first entry gets code 1.
-        If pri = 0 Then
-            pri = 1
-        End If
-
         Try
+
+            Dim pri As Long = max.MaximoMas1("CODTRANSPORTE", "TIPOTRANSPORTE", cnn)
+
+            ' A result of 0 becomes 1, so the first entry gets code 1.
+            If pri = 0 Then
+                pri = 1
+            End If
 
             sql = ""
             sql = "INSERT INTO TIPOTRANSPORTE(CODTRANSPORTE, CODUSUARIO, CODEMPRESA, NUMTRANSPORTE, DESTRANSPORTE) VALUES( " & pri & ", " & codUsuario & ", @codEmpresa, @numTransporte, @desTransporte)"
@@ -95,9 +95,10 @@ Public Class TipoTransporte
 
         Try
             sql = ""
-            sql = "UPDATE TIPOTRANSPORTE SET CODUSUARIO = " & codUsuario & ", DESTRANSPORTE = @desTransporte WHERE CODTRANSPORTE = " & codTipoTransporte & ""
+            sql = "UPDATE TIPOTRANSPORTE SET CODUSUARIO = " & codUsuario & ", NUMTRANSPORTE = @numTransporte, DESTRANSPORTE = @desTransporte WHERE CODTRANSPORTE = " & codTipoTransporte & ""
 
             cmd = New SqlClient.SqlCommand(sql, cnn)
+            cmd.Parameters.AddWithValue("@numTransporte", If(numTipoTransporte, ""))
             cmd.Parameters.AddWithValue("@desTransporte", If(desTipotransporte, ""))
             cmd.ExecuteNonQuery()
 
@@ -123,8 +124,11 @@ Public Class TipoTransporte
         da = New SqlClient.SqlDataAdapter
         da = New SqlClient.SqlDataAdapter("SELECT CODTRANSPORTE FROM TIPOTRANSPORTE WHERE CODEMPRESA = " & cod_empresa & "", cnn)
         ds = New DataSet
-        da.Fill(ds)
-        ser.Cerrar(cnn)
+        Try
+            da.Fill(ds)
+        Finally
+            ser.Cerrar(cnn)
+        End Try
         Return ds
 
     End Function

@@ -32,7 +32,7 @@ Public Class TipoTransporteTests
         tipo.Insertar(1, "2", "7", "Viejo")
         Dim codigo = Codigos(2)(0)
         Assert.True(tipo.Modificar(codigo, 9, "8", "Nuevo"))
-        Assert.Equal(New Object() {9L, "Nuevo", "7"}, Fila(codigo, 2))
+        Assert.Equal(New Object() {9L, "Nuevo", "8"}, Fila(codigo, 2))
     End Sub
 
     <Fact>
