@@ -23,7 +23,6 @@ Public Class TipoTransporte
 
     Public Function Insertar(ByVal codUsuario As Integer, ByVal codEmpresa As String, ByVal numTipoTransporte As String, ByVal desTipoTransporte As String) As Boolean
 
-        cnn = New SqlClient.SqlConnection
         cnn = ser.Abrir
 
         Try
@@ -35,7 +34,6 @@ Public Class TipoTransporte
                 pri = 1
             End If
 
-            sql = ""
             sql = "INSERT INTO TIPOTRANSPORTE(CODTRANSPORTE, CODUSUARIO, CODEMPRESA, NUMTRANSPORTE, DESTRANSPORTE) VALUES( " & pri & ", " & codUsuario & ", @codEmpresa, @numTransporte, @desTransporte)"
 
             cmd = New SqlClient.SqlCommand(sql, cnn)
@@ -63,7 +61,6 @@ Public Class TipoTransporte
 #Region "Eliminar"
     Public Function Eliminar(ByVal codigo As String) As Boolean
         cnn = ser.Abrir
-        sql = ""
 
         Try
             sql = "DELETE FROM TIPOTRANSPORTE WHERE CODTRANSPORTE = @codigo"
@@ -90,11 +87,9 @@ Public Class TipoTransporte
 
     Public Function Modificar(ByVal codTipoTransporte As Long, ByVal codUsuario As Integer, ByVal numTipoTransporte As String, ByVal desTipotransporte As String) As Boolean
 
-        cnn = New SqlClient.SqlConnection
         cnn = ser.Abrir
 
         Try
-            sql = ""
             sql = "UPDATE TIPOTRANSPORTE SET CODUSUARIO = " & codUsuario & ", NUMTRANSPORTE = @numTransporte, DESTRANSPORTE = @desTransporte WHERE CODTRANSPORTE = " & codTipoTransporte & ""
 
             cmd = New SqlClient.SqlCommand(sql, cnn)
@@ -119,9 +114,7 @@ Public Class TipoTransporte
 
     Public Function DsRecorrerCodigo(ByVal cod_empresa As Long) As DataSet
 
-        cnn = New SqlClient.SqlConnection
         cnn = ser.Abrir()
-        da = New SqlClient.SqlDataAdapter
         da = New SqlClient.SqlDataAdapter("SELECT CODTRANSPORTE FROM TIPOTRANSPORTE WHERE CODEMPRESA = " & cod_empresa & "", cnn)
         ds = New DataSet
         Try
@@ -134,10 +127,8 @@ Public Class TipoTransporte
     End Function
 
     Public Function DsRecorrerDescripcion(ByVal codigo_de_busqueda As Long, ByVal cod_empresa As Long) As DataSet
-        cnn = New SqlClient.SqlConnection
         cnn = ser.Abrir()
 
-        da = New SqlClient.SqlDataAdapter
         ' RTRIM drops trailing spaces, so "Camion   " comes back as "Camion" under the original
         ' column names.
         da = New SqlClient.SqlDataAdapter("SELECT CODUSUARIO, RTRIM(DESTRANSPORTE) AS DESTRANSPORTE, RTRIM(NUMTRANSPORTE) AS NUMTRANSPORTE FROM TIPOTRANSPORTE WHERE CODTRANSPORTE = " & codigo_de_busqueda & " AND CODEMPRESA = " & cod_empresa & " ", cnn)
