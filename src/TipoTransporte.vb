@@ -90,7 +90,7 @@ Public Class TipoTransporte
         cnn = ser.Abrir
 
         Try
-            sql = "UPDATE TIPOTRANSPORTE SET CODUSUARIO = " & codUsuario & ", NUMTRANSPORTE = @numTransporte, DESTRANSPORTE = @desTransporte WHERE CODTRANSPORTE = " & codTipoTransporte & ""
+            sql = "UPDATE TIPOTRANSPORTE SET CODUSUARIO = " & codUsuario & ", NUMTRANSPORTE = @numTransporte, DESTRANSPORTE = @desTransporte WHERE CODTRANSPORTE = " & codTipoTransporte
 
             cmd = New SqlClient.SqlCommand(sql, cnn)
             cmd.Parameters.AddWithValue("@numTransporte", If(numTipoTransporte, ""))
@@ -115,7 +115,7 @@ Public Class TipoTransporte
     Public Function DsRecorrerCodigo(ByVal cod_empresa As Long) As DataSet
 
         cnn = ser.Abrir()
-        da = New SqlClient.SqlDataAdapter("SELECT CODTRANSPORTE FROM TIPOTRANSPORTE WHERE CODEMPRESA = " & cod_empresa & "", cnn)
+        da = New SqlClient.SqlDataAdapter("SELECT CODTRANSPORTE FROM TIPOTRANSPORTE WHERE CODEMPRESA = " & cod_empresa, cnn)
         ds = New DataSet
         Try
             da.Fill(ds)
